@@ -2,9 +2,7 @@
 ' the setup makes (/add-driver, /enum-drivers, /delete-driver) and keeps its driver store where
 ' Windows keeps it: one subkey of HKLM\SYSTEM\DriverDatabase\DriverPackages per package, named
 ' "<inf name>_amd64_<hash of the INF>", holding Provider and the published name as default value.
-Imports System
 Imports System.IO
-Imports System.Linq
 Imports System.Security.Cryptography
 Imports Microsoft.Win32
 
