@@ -98,12 +98,15 @@ Public Class SetupTests
         End Using
     End Sub
 
-    Private Sub InstallThroughWizard()
+    ''' <summary>
+    ''' Next, Install, and the status box once the install data is deleted, the last step.
+    ''' </summary>
+    Private Function InstallThroughWizard() As String
         ShowWizard()
         Press("bNext")
         Press("bInstall")
-        WaitForStatus("Successful deleted Install-Data")
-    End Sub
+        Return WaitForStatus("Successful deleted Install-Data")
+    End Function
 
     ''' <summary>
     ''' Runs the built program in the working directory; returns its exit code, standard output and
@@ -179,9 +182,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub WizardInstallRegistersThePackageAndRemovesTheTempFiles()
-        InstallThroughWizard()
-
-        Dim status = Ctl("txtStatus").Text
+        Dim status = InstallThroughWizard()
         Assert.Contains("installation successful.", status)
         Assert.Matches("-Output-+\s+Adding driver package:  moufiltr.inf[\s\S]*Published Name: +oem\d+\.inf\s+-+Output-", status)
         Assert.Equal({Green, Green, Green}, {"pb1", "pb2", "pb3"}.Select(AddressOf Picture))
@@ -220,11 +221,8 @@ Public Class SetupTests
     <Fact>
     Public Sub InstallWithoutPnputilFails()
         File.Delete(Path.Combine(workDir, "pnputil.exe"))
-        ShowWizard()
-        Press("bNext")
-        Press("bInstall")
 
-        Assert.Contains("installation failed", WaitForStatus("Successful deleted Install-Data"))
+        Assert.Contains("installation failed", InstallThroughWizard())
         Assert.Equal(Red, Picture("pb2"))
         Assert.Empty(RegisteredProviders())
     End Sub
