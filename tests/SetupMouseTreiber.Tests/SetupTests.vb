@@ -1,5 +1,6 @@
 Imports System.Drawing
 Imports System.IO
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Microsoft.Win32
@@ -210,6 +211,7 @@ Public Class SetupTests
         Dim install = RunSetup("/silent /install")
         Assert.Equal(0, install.ExitCode)
         Assert.Contains("installation successful.", install.Log)
+        Assert.Single(Regex.Matches(install.Log, "installation running"))
         Assert.Equal({Provider}, RegisteredProviders())
 
         Dim uninstall = RunSetup("/silent /uninstall")
