@@ -155,16 +155,12 @@ Public Class Form1
         DisableGuiElementsDuringSetUP()
 
         InstallDriver()
-
-        EnableCloseButton()
     End Sub
 
     Private Sub bUninstall_Click(sender As Object, e As EventArgs) Handles bUninstall.Click
         DisableGuiElementsDuringSetUP()
 
         UninstallDriver()
-
-        EnableCloseButton()
     End Sub
 
 
@@ -197,7 +193,7 @@ Public Class Form1
                 Dim processInfo = New ProcessStartInfo(Application.ExecutablePath, argString) With {.UseShellExecute = True, .Verb = "runas"}
                 Try
                     Process.Start(processInfo)
-                    Application.Exit()
+                    Environment.Exit(0)
                 Catch ex As Exception
                     If (Logger.SilentMode) Then
                         Logger.Log("Attempt to achieve admin-userrights failed.")
@@ -320,7 +316,8 @@ Public Class Form1
                          UpdateStatus("installation failed: " & ex.Message, Status.Fail, pb2)
                      Finally
                          ' This runs whether installation succeeded, failed or threw, so the temp
-                         ' files are removed in every case. EndSetup then saves the log or exits.
+                         ' files are removed in every case. EndSetup then saves the log, and exits
+                         ' or enables Close.
                          DeleteInstallFiles(infPath, catPath, sysPath)
                          EndSetup()
                      End Try
@@ -368,9 +365,10 @@ Public Class Form1
 
     Private Sub DeleteInstallFiles(infPath As String, catPath As String, sysPath As String)
         UpdateStatus("delete Install-Data...", Status.Load, pb3)
-        File.Delete(infPath)
-        File.Delete(sysPath)
-        File.Delete(catPath)
+        ' A path stays unset when extracting threw before it was written.
+        If infPath IsNot Nothing Then File.Delete(infPath)
+        If sysPath IsNot Nothing Then File.Delete(sysPath)
+        If catPath IsNot Nothing Then File.Delete(catPath)
 
         ' Success is judged by the INF alone.
         If Not File.Exists(infPath) Then
@@ -427,6 +425,9 @@ Public Class Form1
         If (Logger.SilentMode) Then
             ' In silent mode nothing else ends the process once the background work is done.
             Application.Exit()
+        Else
+            ' Close is enabled only now, so the wizard cannot be closed while the work runs.
+            Me.Invoke(Sub() EnableCloseButton())
         End If
 
     End Sub

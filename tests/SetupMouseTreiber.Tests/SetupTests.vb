@@ -59,11 +59,11 @@ Public Class SetupTests
 
     ''' <summary>
     ''' Pumps the form's messages, which Form1's worker thread needs for its Invoke, until the status
-    ''' box holds the text.
+    ''' box holds the text and the ended setup has enabled Close.
     ''' </summary>
     Private Function WaitForStatus(text As String) As String
         Dim deadline = Date.Now.AddSeconds(60)
-        Do Until Ctl("txtStatus").Text.Contains(text) OrElse Date.Now > deadline
+        Do Until Ctl("txtStatus").Text.Contains(text) AndAlso Ctl("bCancel").Enabled OrElse Date.Now > deadline
             Application.DoEvents()
             Thread.Sleep(20)
         Loop
@@ -106,20 +106,23 @@ Public Class SetupTests
         ShowWizard()
         Press("bNext")
         Press("bInstall")
+        Assert.False(Ctl("bCancel").Enabled, "Close while the install runs")
         Return WaitForStatus("Successful deleted Install-Data")
     End Function
 
     ''' <summary>
-    ''' Runs the built program in the working directory; returns its exit code, standard output and
-    ''' log file.
+    ''' Runs the built program in the working directory, killing it after a minute; returns its exit
+    ''' code, standard output and log file.
     ''' </summary>
-    Private Function RunSetup(args As String, Optional user As String = Nothing) As (ExitCode As Integer, Output As String, Log As String)
+    Private Function RunSetup(args As String, Optional user As String = Nothing, Optional tempFolder As String = Nothing) As (ExitCode As Integer, Output As String, Log As String)
         Dim command = $"SetupMouseTreiber.exe {args}"
         Dim info = If(user Is Nothing, New ProcessStartInfo("mono", command), New ProcessStartInfo("runuser", $"-u {user} -- mono {command}"))
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
         info.WorkingDirectory = workDir
+        If tempFolder IsNot Nothing Then info.EnvironmentVariables("TMPDIR") = tempFolder
         Using setup = Process.Start(info)
+            If Not setup.WaitForExit(60000) Then setup.Kill()
             Dim output = setup.StandardOutput.ReadToEnd()
             setup.WaitForExit()
             Dim log = String.Concat(Directory.GetFiles(workDir, "setup-log_*").Select(AddressOf File.ReadAllText))
@@ -187,6 +190,7 @@ Public Class SetupTests
         Assert.Contains("installation successful.", status)
         Assert.Matches("-Output-+\s+Adding driver package:  moufiltr.inf[\s\S]*Published Name: +oem\d+\.inf\s+-+Output-", status)
         Assert.Equal({Green, Green, Green}, {"pb1", "pb2", "pb3"}.Select(AddressOf Picture))
+        Assert.Equal("Close", Ctl("bCancel").Text)
         Assert.Equal({Provider}, RegisteredProviders())
         Assert.False(File.Exists(Path.Combine(Path.GetTempPath(), "moufiltr.inf")))
         Assert.False(File.Exists(Path.Combine(Path.GetTempPath(), "moufiltr.sys")))
@@ -208,6 +212,11 @@ Public Class SetupTests
 
     <Fact>
     Public Sub SilentInstallThenUninstallSucceedWithoutAWindow()
+        Dim noTempFolder = RunSetup("/silent /install", tempFolder:=Path.Combine(workDir, "missing"))
+        Assert.Equal(0, noTempFolder.ExitCode)
+        Assert.Contains("installation failed", noTempFolder.Log)
+        Assert.Contains("Successful deleted Install-Data", noTempFolder.Log)
+
         Dim install = RunSetup("/silent /install")
         Assert.Equal(0, install.ExitCode)
         Assert.Contains("installation successful.", install.Log)
@@ -239,6 +248,10 @@ Public Class SetupTests
 
     <Fact>
     Public Sub UserWhoIsNotAdministratorIsTurnedAway()
+        Dim relaunch = RunSetup("/silent /install", "nobody")
+        Assert.Equal(0, relaunch.ExitCode)
+        Assert.Contains("The Setup needs administrator-rights.", relaunch.Output)
+
         Dim result = RunSetup("/silent /install /elevatedAttempt", "nobody")
 
         Assert.Equal(1, result.ExitCode)
