@@ -100,12 +100,13 @@ Public Class SetupTests
     End Sub
 
     ''' <summary>
-    ''' Next, Install, and the status box once the install data is deleted, the last step.
+    ''' Next, Install, and the status box once the install data is deleted, the last step. Close is
+    ''' checked before messages are pumped, so the worker can't have ended the setup through Invoke.
     ''' </summary>
     Private Function InstallThroughWizard() As String
         ShowWizard()
         Press("bNext")
-        Press("bInstall")
+        DirectCast(Ctl("bInstall"), Button).PerformClick()
         Assert.False(Ctl("bCancel").Enabled, "Close while the install runs")
         Return WaitForStatus("Successful deleted Install-Data")
     End Function
