@@ -22,7 +22,7 @@ Partial Class Form1
     'Das Bearbeiten mit dem Code-Editor ist nicht möglich.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Dim componentResourceManager As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form1))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form1))
         Me.bNext = New System.Windows.Forms.Button()
         Me.lWelcome = New System.Windows.Forms.Label()
         Me.lSetUp1 = New System.Windows.Forms.Label()
@@ -205,7 +205,7 @@ Partial Class Form1
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(9.0!, 20.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.BackgroundImage = CType(componentResourceManager.GetObject("$this.BackgroundImage"), System.Drawing.Image)
+        Me.BackgroundImage = CType(resources.GetObject("$this.BackgroundImage"), System.Drawing.Image)
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.ClientSize = New System.Drawing.Size(1341, 1001)
         Me.Controls.Add(Me.txtStatus)
@@ -224,7 +224,7 @@ Partial Class Form1
         Me.Controls.Add(Me.lWelcome)
         Me.Controls.Add(Me.bNext)
         Me.Controls.Add(Me.lBG)
-        Me.Icon = CType(componentResourceManager.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "Form1"
         Me.Text = "MouseDriver-Setup"
         CType(Me.pb1, System.ComponentModel.ISupportInitialize).EndInit()
