@@ -389,7 +389,7 @@ Public Class Form1
                              Return
                          End If
 
-                         Dim uninstallProcess = createUninstallProcessInfo(oemName)
+                         Dim uninstallProcess = StartUninstallProcess(oemName)
                          If (Not uninstallProcess Is Nothing) Then
                              UpdateStatus("uninstall running...", Status.Load, pb2)
 
@@ -482,7 +482,7 @@ Public Class Form1
         }
     End Function
 
-    Private Function createUninstallProcessInfo(oemName As String) As Process
+    Private Function StartUninstallProcess(oemName As String) As Process
         ' "/uninstall" is passed on to pnputil /delete-driver, where it also removes the driver
         ' from devices using it. "/force" deletes the package even while it is in use.
         Return Process.Start(New ProcessStartInfo(GetCachedPnputilPath(), $"/delete-driver {oemName} {paramUnInstall} /force") With {
