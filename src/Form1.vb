@@ -135,11 +135,11 @@ Public Class Form1
     Private Sub changePbStatus(ByVal pb As PictureBox, ByVal state As Status)
         Select Case state
             Case Status.Load
-                pb.Image = My.Resources.Resources.loader
+                pb.Image = My.Resources.loader
             Case Status.Success
-                pb.Image = My.Resources.Resources.go
+                pb.Image = My.Resources.go
             Case Status.Fail
-                pb.Image = My.Resources.Resources._stop
+                pb.Image = My.Resources._stop
         End Select
     End Sub
 
@@ -186,7 +186,7 @@ Public Class Form1
                 Dim originalArgs As IEnumerable(Of String) = Environment.GetCommandLineArgs().Skip(1)
                 ' Any earlier elevation flag is removed, so the relaunched process gets exactly
                 ' one, appended at the end.
-                Dim filteredArgs As IEnumerable(Of String) = originalArgs.Where(Function(a) Not a.Equals($"{paramElevated}", StringComparison.OrdinalIgnoreCase))
+                Dim filteredArgs As IEnumerable(Of String) = originalArgs.Where(Function(a) Not a.Equals(paramElevated, StringComparison.OrdinalIgnoreCase))
                 ' With arguments "/silent /install" the relaunch gets "/silent /install
                 ' /elevatedAttempt".
                 Dim argString As String = String.Join(" ", filteredArgs) & " " & paramElevated
@@ -197,7 +197,7 @@ Public Class Form1
                 Catch ex As Exception
                     If (Logger.SilentMode) Then
                         Logger.Log("Attempt to achieve admin-userrights failed.")
-                        Logger.SaveLog(Nothing)
+                        Logger.SaveLog()
                     Else
                         MessageBox.Show("Attempt to achieve admin-userrights failed.", "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
@@ -211,7 +211,7 @@ Public Class Form1
         If Logger.SilentMode Then
             Console.WriteLine(adminIsNeeded)
             Logger.Log(adminIsNeeded)
-            Logger.SaveLog(Nothing)
+            Logger.SaveLog()
         Else
             MessageBox.Show($"{adminIsNeeded}{vbCrLf} User has not enough rights", "Use a different user", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
@@ -250,7 +250,7 @@ Public Class Form1
     End Function
 
     Private Function CheckProvider(path As String) As Boolean
-        Using keyProvider As RegistryKey = Registry.LocalMachine.OpenSubKey($"{path}")
+        Using keyProvider As RegistryKey = Registry.LocalMachine.OpenSubKey(path)
             If (keyProvider IsNot Nothing) Then
                 Dim providerValue As String = TryCast(keyProvider.GetValue("Provider"), String)
                 ' The value is lower-cased before comparing, so the provider constant must stay
@@ -419,7 +419,7 @@ Public Class Form1
         ' checkbox is ticked. The checkbox is disabled during setup, so its state cannot change
         ' mid-run.
         If (Logger.SilentMode OrElse (cbLog IsNot Nothing AndAlso cbLog.Checked)) Then
-            Logger.SaveLog(Nothing)
+            Logger.SaveLog()
         End If
 
         If (Logger.SilentMode) Then
